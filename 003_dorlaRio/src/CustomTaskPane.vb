@@ -1,0 +1,97 @@
+''' <summary>
+''' These values cross COM as plain integers and must match Office's numbering, so they must not
+''' be renumbered.
+''' </summary>
+Public Enum MsoCTPDockPosition
+    msoCTPDockPositionLeft = 0
+    msoCTPDockPositionTop = 1
+    msoCTPDockPositionRight = 2
+    msoCTPDockPositionBottom = 3
+    msoCTPDockPositionFloating = 4
+End Enum
+
+
+Public Enum MsoCTPDockPositionRestrict
+    msoCTPDockPositionRestrictNone = 0
+    msoCTPDockPositionRestrictNoChange = 1
+    msoCTPDockPositionRestrictNoHorizontal = 2
+    msoCTPDockPositionRestrictNoVertical = 3
+End Enum
+
+#Region "CustomTaskPane"
+
+
+''' <summary>
+''' This GUID and these DispIds must match Office's own interface, because calls dispatch by id.
+''' 4288 = 0x10C0 = FDispatchable (0x1000) + FNonExtensible (0x80) + FDual (0x40).
+''' </summary>
+<System.Runtime.InteropServices.ComImport()> _
+<System.Runtime.InteropServices.TypeLibType(CType(4288, System.Runtime.InteropServices.TypeLibTypeFlags))> _
+<System.Reflection.DefaultMember("Title")> _
+<System.Runtime.InteropServices.Guid("000C033B-0000-0000-C000-000000000046")> _
+Public Interface _CustomTaskPane
+
+    ''' <summary>
+    ''' DispId 0 is the default member, which agrees with DefaultMember("Title").
+    ''' </summary>
+    <System.Runtime.InteropServices.DispId(0)> ReadOnly Property Title() As String
+
+    <System.Runtime.InteropServices.DispId(1)> ReadOnly Property Application() As Object
+
+    <System.Runtime.InteropServices.DispId(2)> ReadOnly Property Window() As Object
+
+    <System.Runtime.InteropServices.DispId(3)> Property Visible() As Boolean
+
+    <System.Runtime.InteropServices.DispId(4)> ReadOnly Property ContentControl() As Object
+
+    <System.Runtime.InteropServices.DispId(5)> Property Height() As Integer
+
+    <System.Runtime.InteropServices.DispId(6)> Property Width() As Integer
+
+    <System.Runtime.InteropServices.DispId(7)> Property DockPosition() As MsoCTPDockPosition
+
+    <System.Runtime.InteropServices.DispId(8)> Property DockPositionRestrict() As MsoCTPDockPositionRestrict
+
+    <System.Runtime.InteropServices.DispId(9)> Sub Delete()
+
+End Interface
+
+#End Region
+
+#Region "Ribbon"
+
+Public Enum BackstageGroupStyle
+    BackstageGroupStyleNormal = 0
+    BackstageGroupStyleWarning = 1
+    BackstageGroupStyleError = 2
+End Enum
+
+''' <summary>
+''' 4160 = 0x1040 = FDispatchable (0x1000) + FDual (0x40).
+''' </summary>
+<System.Runtime.InteropServices.ComImport()> _
+<System.Runtime.InteropServices.Guid("000C0396-0000-0000-C000-000000000046")> _
+<System.Runtime.InteropServices.TypeLibType(CType(4160, System.Runtime.InteropServices.TypeLibTypeFlags))> _
+Public Interface IRibbonExtensibility
+
+    ''' <summary>
+    ''' This returns the ribbon XML for the given ribbon id, passed both ways as a BSTR.
+    ''' </summary>
+    <System.Runtime.InteropServices.DispId(1)> Function GetCustomUI(<System.Runtime.InteropServices.[In](), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)> ByVal RibbonID As String) As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)> String
+
+End Interface
+
+<System.Runtime.InteropServices.TypeLibType(CType(4160, System.Runtime.InteropServices.TypeLibTypeFlags))> _
+<System.Runtime.InteropServices.Guid("000C0395-0000-0000-C000-000000000046")> _
+<System.Runtime.InteropServices.ComImport()> _
+Public Interface IRibbonControl
+
+    <System.Runtime.InteropServices.DispId(1)> ReadOnly Property Id() As String
+
+    <System.Runtime.InteropServices.DispId(2)> ReadOnly Property Context() As Object
+
+    <System.Runtime.InteropServices.DispId(3)> ReadOnly Property Tag() As String
+
+End Interface
+
+#End Region
