@@ -24,12 +24,12 @@ Public Class clsUpdateManager
             Dim mainNode As XmlNode = configXml.GetNodeByXpath("//ROOT/Settings/solution")
             If (mainNode IsNot Nothing) Then
                 aux = deCryptString(configXml.getAttributeValue("LUD", mainNode), "YOUR_ENCRYPTION_KEY")
-                If Not (IsDate(aux)) Then aux = Format(Convert.ToDateTime("31-12-1899"), "dd-MM-yyyy")
-                lastUpdateDate = Convert.ToDateTime(aux)
+                If Not DateTime.TryParseExact(aux, "dd-MM-yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, lastUpdateDate) Then aux = "31-12-1899"
+                lastUpdateDate = DateTime.ParseExact(aux, "dd-MM-yyyy", Globalization.CultureInfo.InvariantCulture)
             End If
         End If
-        If Not (IsDate(aux)) Then aux = Format(Convert.ToDateTime("31-12-1899"), "dd-MM-yyyy")
-        lastUpdateDate = Convert.ToDateTime(aux)
+        If Not DateTime.TryParseExact(aux, "dd-MM-yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, lastUpdateDate) Then aux = "31-12-1899"
+        lastUpdateDate = DateTime.ParseExact(aux, "dd-MM-yyyy", Globalization.CultureInfo.InvariantCulture)
 
     End Sub
 

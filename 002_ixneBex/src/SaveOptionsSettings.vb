@@ -9,11 +9,11 @@ Public Class SaveOptionsSettings
             fontSettings.slideText = chkSlideText.Checked
             ' If no picture option is checked, printPictures keeps its earlier value.
             If rbWithoutPictures.Checked Then
-                fontSettings.printPictures = Enums.PrintPictures.modeWithoutPictures
+                fontSettings.printPictures = MidaNorSettings.PictureOption.withoutPictures
             ElseIf rbGrayscalePictures.Checked Then
-                fontSettings.printPictures = Enums.PrintPictures.modeGrayscalePictures
+                fontSettings.printPictures = MidaNorSettings.PictureOption.grayscalePicures
             ElseIf rbPrintPictures.Checked Then
-                fontSettings.printPictures = Enums.PrintPictures.modePrintPictures
+                fontSettings.printPictures = MidaNorSettings.PictureOption.printPictures
             End If
         End If
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
@@ -43,10 +43,10 @@ Public Class SaveOptionsSettings
                 chkConvertColorToBlack.Checked = fontSettings.convertColorToBlack
                 chkConvertTables.Checked = fontSettings.convertTables
                 chkDirectSelectionPrint.Checked = fontSettings.directSelectionPrint
-                rbWithoutPictures.Checked = (fontSettings.printPictures = Enums.PrintPictures.modeWithoutPictures)
+                rbWithoutPictures.Checked = (fontSettings.printPictures = MidaNorSettings.PictureOption.withoutPictures)
                 chkSlideText.Checked = fontSettings.slideText
-                rbGrayscalePictures.Checked = (fontSettings.printPictures = Enums.PrintPictures.modeGrayscalePictures)
-                rbPrintPictures.Checked = (fontSettings.printPictures = Enums.PrintPictures.modePrintPictures)
+                rbGrayscalePictures.Checked = (fontSettings.printPictures = MidaNorSettings.PictureOption.grayscalePicures)
+                rbPrintPictures.Checked = (fontSettings.printPictures = MidaNorSettings.PictureOption.printPictures)
             End If
         Catch ex As Exception
             ' Errors are only shown, and the form still opens with whatever was loaded so far.
