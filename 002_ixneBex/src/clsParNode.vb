@@ -187,7 +187,7 @@ Public Class clsParNode
         newAttr = Nothing
         Try
             If Not pNode Is Nothing Then
-                NewNode = pNode.OwnerDocument.CreateElement("fonts", nsmgr.LookupNamespace("wx"))
+                NewNode = pNode.OwnerDocument.CreateElement("font", nsmgr.LookupNamespace("wx"))
                 NewNode.Prefix = "wx"
                 newAttr = pNode.OwnerDocument.CreateAttribute("val", nsmgr.LookupNamespace("wx"))
                 newAttr.Prefix = "wx"
