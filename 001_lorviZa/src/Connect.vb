@@ -209,7 +209,7 @@ Partial Public Class Connect
     ''' <summary>
     ''' EntryIDs of printed copies, which RemovePrintedMailItems deletes in one pass.
     ''' </summary>
-    Protected Friend objInspectorEntryID As List(Of String)
+    Protected Friend objInspectorEntryID As New List(Of String)
 
     Private oTranslater As ixneBex.clsTranslation
     Private htmlDocument As mshtml.IHTMLDocument2

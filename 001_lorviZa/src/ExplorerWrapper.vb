@@ -20,6 +20,16 @@ Public Class ExplorerWrapper
         Finalize()
     End Sub
 
+    ''' <summary>
+    ''' Close calls it: the wrapper leaves its list and its window, and the collector need not
+    ''' run it again.
+    ''' </summary>
+    Protected Overrides Sub Finalize()
+        RemoveExplorerFromCollection(Me)
+        myExplorer = Nothing
+        GC.SuppressFinalize(Me)
+    End Sub
+
     Public ReadOnly Property explorerID() As Integer
         Get
             Return Explorer_ID

@@ -38,6 +38,16 @@ Public Class InspectorWrapper
         Finalize()
     End Sub
 
+    ''' <summary>
+    ''' Close calls it: the wrapper leaves its list and its window, and the collector need not
+    ''' run it again.
+    ''' </summary>
+    Protected Overrides Sub Finalize()
+        RemoveInspectorFromCollection(Me)
+        myInspector = Nothing
+        GC.SuppressFinalize(Me)
+    End Sub
+
     Public ReadOnly Property inspectorID() As Integer
         Get
             Return Inspector_ID

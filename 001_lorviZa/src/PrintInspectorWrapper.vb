@@ -11,8 +11,30 @@ Public Class PrintInspectorWrapper
 
     Private myParent As Connect
 
+    ''' <summary>
+    ''' Listens to the window's command bars: an update while it is the active window closes it.
+    ''' </summary>
+    Public Sub New(ByRef oInspector As Outlook.Inspector, ByRef my_Parent As Connect)
+        printinspectorIDCounter += 1
+        Inspector_ID = printinspectorIDCounter
+        myParent = my_Parent
+        myInspector = oInspector
+        myCommandBars = oInspector.CommandBars
+        AddHandler myCommandBars.OnUpdate, AddressOf myCommandBars_Update
+    End Sub
+
     Friend Sub Close()
         Finalize()
+    End Sub
+
+    ''' <summary>
+    ''' Close calls it: the wrapper leaves its list and its window, and the collector need not
+    ''' run it again.
+    ''' </summary>
+    Protected Overrides Sub Finalize()
+        RemovePrintInspectorFromCollection(Me)
+        myInspector = Nothing
+        GC.SuppressFinalize(Me)
     End Sub
 
     Public ReadOnly Property inspectorID() As Integer

@@ -16,6 +16,22 @@ Namespace OutlookUI2003
         Public isWordBar As Boolean
 
         ''' <summary>
+        ''' The inspector's "Midanor" bar, made when missing. With Word as the editor the
+        ''' inspector's bars are Word's, and a bar found there is the Word add-in's.
+        ''' </summary>
+        Sub New(ByVal inspector As Interop.Outlook.Inspector)
+            Try
+                For Each cBar As CommandBar In inspector.CommandBars
+                    If oBar Is Nothing And cBar.Name = "Midanor" Then oBar = cBar
+                Next
+                isWordBar = Not oBar Is Nothing And inspector.EditorType = Interop.Outlook.OlEditorType.olEditorWord
+                If oBar Is Nothing Then oBar = inspector.CommandBars.Add("Midanor", MsoBarPosition.msoBarTop, , True)
+                oBar.Visible = True
+            Catch
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' Returns Nothing if the bar is unset or any step fails. The translated caption is used
         ''' for both the caption and the tooltip.
         ''' </summary>
