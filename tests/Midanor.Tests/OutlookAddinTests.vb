@@ -25,47 +25,6 @@ Public Class OutlookAddinTests
         "<p style=""font-family:Verdana; font-size:10pt"">Inline Verdana</p>" &
         "<p class=MsoNormal style=""font-size:10pt"">Sized normal</p></body></html>"
 
-    Private Class HostRibbon
-        Implements lorviZa.IRibbonUI
-        Public Invalidations As Integer
-        Public Sub Invalidate() Implements lorviZa.IRibbonUI.Invalidate
-            Threading.Interlocked.Increment(Invalidations)
-        End Sub
-        Public Sub InvalidateControl(ControlID As String) Implements lorviZa.IRibbonUI.InvalidateControl
-        End Sub
-        Public Sub InvalidateControlMso(ControlID As String) Implements lorviZa.IRibbonUI.InvalidateControlMso
-        End Sub
-        Public Sub ActivateTab(ControlID As String) Implements lorviZa.IRibbonUI.ActivateTab
-        End Sub
-        Public Sub ActivateTabMso(ControlID As String) Implements lorviZa.IRibbonUI.ActivateTabMso
-        End Sub
-        Public Sub ActivateTabQ(ControlID As String, [Namespace] As String) Implements lorviZa.IRibbonUI.ActivateTabQ
-        End Sub
-    End Class
-
-    Private Class HostControl
-        Implements lorviZa.IRibbonControl
-        Private ReadOnly controlId As String
-        Public Sub New(ByVal id As String)
-            controlId = id
-        End Sub
-        Public ReadOnly Property Id As String Implements lorviZa.IRibbonControl.Id
-            Get
-                Return controlId
-            End Get
-        End Property
-        Public ReadOnly Property Context As Object Implements lorviZa.IRibbonControl.Context
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public ReadOnly Property Tag As String Implements lorviZa.IRibbonControl.Tag
-            Get
-                Return ""
-            End Get
-        End Property
-    End Class
-
     Private ReadOnly printerDir As String = Path.Combine(Path.GetTempPath(), "midanor-outlook-tests-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly custom As Array = New Object() {}
     Private outlookApp As Outlook.Application

@@ -15,48 +15,6 @@ Public Class WordAddinTests
         "<w:p><w:r><w:t>The Normal style prints this line.</w:t></w:r></w:p>" &
         "<w:sectPr/></wx:sect></w:body></w:wordDocument>"
 
-    ' The ribbon Office shows; Invalidate makes Office ask every callback again.
-    Private Class HostRibbon
-        Implements dorlaRio.IRibbonUI
-        Public Invalidations As Integer
-        Public Sub Invalidate() Implements dorlaRio.IRibbonUI.Invalidate
-            Threading.Interlocked.Increment(Invalidations)
-        End Sub
-        Public Sub InvalidateControl(ControlID As String) Implements dorlaRio.IRibbonUI.InvalidateControl
-        End Sub
-        Public Sub InvalidateControlMso(ControlID As String) Implements dorlaRio.IRibbonUI.InvalidateControlMso
-        End Sub
-        Public Sub ActivateTab(ControlID As String) Implements dorlaRio.IRibbonUI.ActivateTab
-        End Sub
-        Public Sub ActivateTabMso(ControlID As String) Implements dorlaRio.IRibbonUI.ActivateTabMso
-        End Sub
-        Public Sub ActivateTabQ(ControlID As String, [Namespace] As String) Implements dorlaRio.IRibbonUI.ActivateTabQ
-        End Sub
-    End Class
-
-    Private Class HostControl
-        Implements dorlaRio.IRibbonControl
-        Private ReadOnly controlId As String
-        Public Sub New(ByVal id As String)
-            controlId = id
-        End Sub
-        Public ReadOnly Property Id As String Implements dorlaRio.IRibbonControl.Id
-            Get
-                Return controlId
-            End Get
-        End Property
-        Public ReadOnly Property Context As Object Implements dorlaRio.IRibbonControl.Context
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public ReadOnly Property Tag As String Implements dorlaRio.IRibbonControl.Tag
-            Get
-                Return ""
-            End Get
-        End Property
-    End Class
-
     Private word As Interop.Word.Application
     Private addIn As dorlaRio.Connect
     Private ribbon As HostRibbon
