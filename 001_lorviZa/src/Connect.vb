@@ -243,9 +243,10 @@ Partial Public Class Connect
                 objExplorers = OutlookApp.Explorers
                 ' Attach to Inspector events
                 objInspectors = OutlookApp.Inspectors
-                'clear explorer and inspector collections
-                Common.colExplorers.Clear()
-                Common.colInspectors.Clear()
+                'new explorer, inspector and print inspector collections (OnDisconnection leaves them Nothing)
+                Common.colExplorers = New Collection
+                Common.colInspectors = New Collection
+                Common.colPrintInspectors = New Collection
                 If OutlookApp.Explorers.Count > 0 Then
                     For Each explr As Outlook.Explorer In OutlookApp.Explorers
                         Common.colExplorers.Add(New ExplorerWrapper(explr, Me))
@@ -968,8 +969,8 @@ Partial Public Class Connect
     End Function
     ''' <summary>
     ''' HTML sizes 1 to 7 map to points, so 3 gives 12, and "14pt" gives 14. Other whole numbers,
-    ''' other units such as px, and Nothing all return 0. Fractional values such as "10.5pt" throw
-    ''' from Convert.ToInt16.
+    ''' other units such as px, and Nothing all return 0. Fractional values such as "10.5pt" are
+    ''' rounded to whole points.
     ''' </summary>
     Private Function getFontSizeInPoint(ByVal inSize As String) As Short
         If Not inSize Is Nothing Then
@@ -991,7 +992,7 @@ Partial Public Class Connect
                         Return 36
                 End Select
             ElseIf inSize.Contains("pt") Then
-                Return Convert.ToInt16(inSize.Replace("pt", ""))
+                Return Convert.ToInt16(Double.Parse(inSize.Replace("pt", ""), Globalization.CultureInfo.InvariantCulture))
             End If
         Else
             Return Nothing
@@ -1083,7 +1084,7 @@ Partial Public Class Connect
         Dim iniFile As New ixneBex.clsIniFile
         ' Nothing is configured when the common settings file cannot be opened, but the licence
         ' check still runs.
-        If iniFile.SetFileName(ixneBex.LibCommon.myCommonAppPath & "\midanorSettings.xml", False) Then
+        If iniFile.SetFileName(ixneBex.LibCommon.myCommonAppPath & "\MidanorSettings.xml", False) Then
             LibCommon.checkAndUnzipFontZipFiles()
             Dim lastCfgUpdate As DateTime = Nothing
             ' The registry keeps the settings file's last write time as ticks. With no value the

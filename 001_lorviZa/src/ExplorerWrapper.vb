@@ -53,6 +53,7 @@ Public Class ExplorerWrapper
             Item.Delete()
             Item = Nothing
         Next
+        myParent.objInspectorEntryID.Clear()
         ' Two collect-and-finalize passes free the released item references before the wrapper
         ' finalizes.
         System.GC.Collect()

@@ -117,7 +117,7 @@ Imports System.Xml.XPath
         End Try
     End Sub
 
-    Private Sub wordApp_WindowActivate(ByVal Doc As Word.Document, ByVal Wn As Word.Window)
+    Private Sub wordApp_WindowActivate(ByVal Doc As Word.Document, ByVal Wn As Word.Window) Handles wordApp.WindowActivate
         Try
             ' E-mail windows are skipped, so the Midanor bar is shown only for normal
             ' documents.
@@ -747,7 +747,7 @@ Imports System.Xml.XPath
         uninstallAllFonts()
         Dim myIniFile As New clsIniFile
         With myIniFile
-            If .SetFileName(myCommonAppPath & "\midanorSettings.xml", False) Then
+            If .SetFileName(myCommonAppPath & "\MidanorSettings.xml", False) Then
                 ' check the zip fonts if changed or not installed
                 checkAndUnzipFontZipFiles()
                 Dim lastConfigDate As New DateTime
@@ -825,7 +825,7 @@ Imports System.Xml.XPath
         uninstallAllFonts()
         Dim myIniFile As New clsIniFile
         With myIniFile
-            If .SetFileName(myCommonAppPath & "\midanorSettings.xml", False) Then
+            If .SetFileName(myCommonAppPath & "\MidanorSettings.xml", False) Then
                 ' check the zip fonts if changed or not installed
                 checkAndUnzipFontZipFiles()
                 Dim lastConfigDate As New DateTime

@@ -12,7 +12,6 @@ Partial Public Class Connect
                 If Val(wordApp.Version) < 12 Then
                     Initialize2003Ui()
                 End If
-                AddHandler wordApp.WindowActivate, AddressOf wordApp_WindowActivate
                 If Val(wordApp.Version) = 11 Then
                     backgroundworker_DoWork(Nothing, Nothing)
                     backgroundworker_RunWorkerCompleted(Nothing, Nothing)

@@ -1,10 +1,11 @@
 ' Plays Outlook's part for the Outlook add-in, as Outlook drives a COM add-in, and no more:
-'   OutlookHost.exe [--version 12.0] mail.html|mail.txt [click ...]
+'   OutlookHost.exe [--version 12.0] [--language 1033] mail.html|mail.txt [click ...]
 ' creates the stand-in Outlook (version 11 shows the Outlook 2003 toolbar in the mail window, later
-' versions the ribbon), puts the mail (HTML, or else plain text) into the store as a received mail and
-' opens it, connects lorviZa.Connect, lists the mail window's ribbon (each control with what its
-' callbacks answer) or its toolbars, clicks the ribbon ids or toolbar buttons named (Print,
-' PrintWithDialog, Settings), activates the explorer and disconnects.
+' versions the ribbon; language is Outlook's user-interface language, e.g. 1043 for Dutch), puts
+' the mail (HTML, or else plain text) into the store as a received mail and opens it, connects
+' lorviZa.Connect, lists the mail window's ribbon (each control with what its callbacks answer) or
+' its toolbars, clicks the ribbon ids or toolbar buttons named (Print, PrintWithDialog, Settings),
+' activates the explorer and disconnects.
 Imports System.Reflection
 Imports System.Xml
 Imports Outlook = Interop.Outlook
@@ -85,19 +86,20 @@ Module OutlookHost
     <STAThread()>
     Sub Main(ByVal args As String())
         Dim version As String = "12.0"
+        Dim language As Integer = 1033
         Dim rest As New List(Of String)(args)
-        If rest.Count > 1 AndAlso rest(0) = "--version" Then
-            version = rest(1)
+        Do While rest.Count > 1 AndAlso rest(0).StartsWith("--")
+            If rest(0) = "--version" Then version = rest(1) Else language = CInt(rest(1))
             rest.RemoveRange(0, 2)
-        End If
+        Loop
         If rest.Count = 0 Then
-            Console.WriteLine("usage: OutlookHost.exe [--version 12.0] mail.html|mail.txt [click ...]")
+            Console.WriteLine("usage: OutlookHost.exe [--version 12.0] [--language 1033] mail.html|mail.txt [click ...]")
             Environment.Exit(2)
         End If
         If Not version.Contains(".") Then version &= ".0"
         Console.WriteLine("Printer folder: " & PrinterStandIn.Printer.Folder)
 
-        Dim outlookApp As New Outlook.Application(version, Threading.Thread.CurrentThread.CurrentUICulture.LCID)
+        Dim outlookApp As New Outlook.Application(version, language)
         Dim mail As Outlook.MailItem = CType(outlookApp.CreateItem(Outlook.OlItemType.olMailItem), Outlook.MailItem)
         mail.Subject = IO.Path.GetFileNameWithoutExtension(rest(0))
         mail.To = "you@example.org"

@@ -15,11 +15,12 @@ Public Class OutlookAddinTests
 
     Private Shared ReadOnly w As XNamespace = "http://schemas.microsoft.com/office/word/2003/wordml"
 
-    ' A style sheet (a normal style in range, a rule out of range), font elements (in and out of
-    ' range), inline styles (a listed font, a font with fallbacks, an unlisted font, a size only).
+    ' A style sheet (a normal style in range, a rule out of range, a rule of a fractional size),
+    ' font elements (in and out of range), inline styles (a listed font, a font with fallbacks, an
+    ' unlisted font, a size only, a fractional size).
     Private Const HtmlMail As String =
-        "<html><head><style>p.MsoNormal {font-family:""Times New Roman""; font-size:12.0pt} .Big {font-family:Arial; font-size:20pt}</style></head><body>" &
-        "<p class=MsoNormal>Normal text</p><p class=Big>Big text</p>" &
+        "<html><head><style>p.MsoNormal {font-family:""Times New Roman""; font-size:12.0pt} .Big {font-family:Arial; font-size:20pt} .Half {font-family:Arial; font-size:10.5pt}</style></head><body>" &
+        "<p class=MsoNormal>Normal text</p><p class=Big>Big text</p><p class=Half>Half rule</p><p style=""font-family:Arial; font-size:10.5pt"">Half inline</p>" &
         "<p><font face=Arial size=2>Small font</font> <font face=Arial size=7>Huge font</font></p>" &
         "<p style=""font-family:'Arial', sans-serif; font-size:10pt"">Inline Arial</p>" &
         "<p style=""font-family:Verdana; font-size:10pt"">Inline Verdana</p>" &
@@ -34,11 +35,6 @@ Public Class OutlookAddinTests
     Public Sub New()
         Environment.SetEnvironmentVariable("MIDANOR_PRINTER_DIR", printerDir)
         TestEnvironment.PrepareSettings()
-        ' Outlook loads the add-in once; the window lists that an earlier Connect released at its
-        ' disconnection are made anew for this one.
-        For Each name As String In {"colInspectors", "colPrintInspectors", "colExplorers"}
-            CommonField(name).SetValue(Nothing, New Collection)
-        Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -80,7 +76,7 @@ Public Class OutlookAddinTests
         addIn = New lorviZa.Connect
         addIn.OnConnection(outlookApp, Extensibility.ext_ConnectMode.ext_cm_Startup, New Microsoft.Office.Core.COMAddIn, custom)
         addIn.ribbonLoaded(ribbon)
-        addIn.OnStartupComplete(custom)
+        Assert.Empty(TestEnvironment.AnswerDialogs(Sub() addIn.OnStartupComplete(custom)))
         Dim worker As BackgroundWorker = CType(GetType(lorviZa.Connect).GetField("_backgroundworker", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(addIn), BackgroundWorker)
         Assert.True(Threading.SpinWait.SpinUntil(Function() worker Is Nothing OrElse Not worker.IsBusy, 30000))
         Return mail
@@ -124,6 +120,7 @@ Public Class OutlookAddinTests
         outlookApp = New Outlook.Application("11.0", 1043)
         StartOutlook("11.0", "Hello", False)
         Assert.Equal("1043", LibCommon.officeLanguageID)
+        TestEnvironment.AssertSettingsFileInRegistry()
         Assert.Equal(1, Wrappers("colInspectors").Count)
         Assert.Equal(1, Wrappers("colExplorers").Count)
 
@@ -137,10 +134,16 @@ Public Class OutlookAddinTests
         Assert.Equal(1, Wrappers("colInspectors").Count)
 
         ' Each wrapper's Close takes it out of its list, so the disconnection ends.
-        Dim shutDown As Task = Task.Run(Sub() addIn.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, custom))
+        Dim shutDown As Task = Task.Run(Sub() addIn.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_UserClosed, custom))
         Assert.True(shutDown.Wait(10000))
-        addIn = Nothing
         Assert.Null(Wrappers("colInspectors"))
+
+        ' Switched on again in the same Outlook, the add-in wraps the open windows anew.
+        addIn = New lorviZa.Connect
+        Assert.Empty(TestEnvironment.AnswerDialogs(Sub() addIn.OnConnection(outlookApp, Extensibility.ext_ConnectMode.ext_cm_AfterStartup, New Microsoft.Office.Core.COMAddIn, custom)))
+        Assert.Equal(1, Wrappers("colInspectors").Count)
+        Assert.Equal(2, Wrappers("colExplorers").Count)
+        Assert.True(addIn.getPrintVisibility(New HostControl("Print")))
     End Sub
 
     <Fact>
@@ -203,6 +206,8 @@ Public Class OutlookAddinTests
         Assert.Equal("Midanor Arial", fonts("Inline Arial"))
         Assert.Equal("Verdana", fonts("Inline Verdana"))
         Assert.Equal("Midanor Times", fonts("Sized normal"))
+        Assert.Equal("Midanor Arial", fonts("Half rule"))
+        Assert.Equal("Midanor Arial", fonts("Half inline"))
         Assert.Equal(HtmlMail, mail.HTMLBody)
         Assert.NotSame(mail, outlookApp.ActiveInspector.CurrentItem)
     End Sub
@@ -263,10 +268,14 @@ Public Class OutlookAddinTests
         Assert.Throws(Of COMException)(Function() outlookApp.Session.GetItemFromID(copyID))
         Assert.Same(mail, outlookApp.Session.GetItemFromID(mail.EntryID))
 
+        ' A second Outlook window closing deletes the copies too; later activations find none left.
+        Dim secondExplorer As Outlook.Explorer = outlookApp.Explorers.Add()
         Click("Print")
         copyID = CType(outlookApp.ActiveInspector.CurrentItem, Outlook.MailItem).EntryID
-        outlookApp.ActiveExplorer().Close()
+        secondExplorer.Close()
         Assert.Throws(Of COMException)(Function() outlookApp.Session.GetItemFromID(copyID))
+        Assert.Empty(TestEnvironment.AnswerDialogs(Sub() mail.GetInspector.Activate()))
+        Assert.Same(mail, outlookApp.Session.GetItemFromID(mail.EntryID))
     End Sub
 
     <Fact>

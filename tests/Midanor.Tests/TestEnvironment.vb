@@ -24,6 +24,24 @@ Public Module TestEnvironment
     End Sub
 
     ''' <summary>
+    ''' What an add-in's start-up work copies from the installed settings file into the registry:
+    ''' each of its userSettings, the fonts of its font modules, and the file's date.
+    ''' </summary>
+    Public Sub AssertSettingsFileInRegistry()
+        Dim settingsFile As String = Path.Combine(LibCommon.myCommonAppPath, "MidanorSettings.xml")
+        Using midanor As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Midanor")
+            Dim userSettings As XAttribute() = XDocument.Load(settingsFile).Descendants("userSettings").Attributes().ToArray()
+            Xunit.Assert.Equal(9, userSettings.Length)
+            For Each setting As XAttribute In userSettings
+                Xunit.Assert.Equal(setting.Value, CStr(midanor.OpenSubKey("UserSettings").GetValue(setting.Name.LocalName)))
+            Next
+            Dim fonts As Microsoft.Win32.RegistryKey = midanor.OpenSubKey("Fonts")
+            Xunit.Assert.Equal({"Arial", "Times New Roman"}, fonts.GetSubKeyNames().Select(Function(key) CStr(fonts.OpenSubKey(key).GetValue("fontName"))).OrderBy(Function(name) name))
+            Xunit.Assert.Equal(File.GetLastWriteTime(settingsFile).Ticks.ToString(), CStr(midanor.GetValue("lastConfigDate")))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' validApp on, and the font list: Arial (the plain-text mail font) and Times New Roman, each
     ''' replaced from 8 to 14 points, with their font files in the font folder.
     ''' </summary>

@@ -104,6 +104,7 @@ Public Class WordAddinTests
     <Xunit.Fact>
     Public Sub StartUpMakesTheToolbarInWord2003AndTheRibbonLater()
         StartWord("11.0")
+        TestEnvironment.AssertSettingsFileInRegistry()
         Dim bar As Microsoft.Office.Core.CommandBar = word.CommandBars("Midanor")
         Xunit.Assert.Equal({"Print", "PrintWithDialog", "Settings"}, Enumerable.Range(1, bar.Controls.Count).Select(Function(i) bar.Controls(i).Tag))
         Xunit.Assert.Equal("Print with the Midanor fonts", bar.Controls(1).TooltipText)
@@ -117,7 +118,11 @@ Public Class WordAddinTests
         Xunit.Assert.False(bar.Visible)
         word.Documents.Open(letterFile)
         Xunit.Assert.True(bar.Visible)
-        addIn.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, custom)
+        ' Switched off while Word runs on, the add-in hears no more window activations.
+        Xunit.Assert.Empty(TestEnvironment.AnswerDialogs(Sub() addIn.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_UserClosed, custom)))
+        bar.Visible = False
+        Xunit.Assert.Empty(TestEnvironment.AnswerDialogs(Sub() word.Documents.Open(letterFile)))
+        Xunit.Assert.False(bar.Visible)
 
         StartWord("12.0")
         Xunit.Assert.Equal(0, word.CommandBars.Count)
