@@ -848,7 +848,7 @@ Partial Public Class Connect
                     LibCommon.oFont = LibCommon.mFonts.getPlainTextMailFont
                     If Not LibCommon.oFont Is Nothing Then
                         If shtFontSize >= LibCommon.oFont.MinSize And shtFontSize <= LibCommon.oFont.MaxSize Then
-                            processStyle.fontFamily = Replace(processStyle.fontFamily, sngFontName, LibCommon.oFont.MidaNorName, 1)
+                            processStyle.fontFamily = Replace(processStyle.fontFamily, sngFontName, LibCommon.oFont.MidaNorName, 1, 1)
                             ' A family that reads back as "undefined" is overwritten with the eco
                             ' name alone.
                             If processStyle.fontFamily = "undefined" Then
@@ -863,7 +863,7 @@ Partial Public Class Connect
                             'ok, found the font name into my collection, do we need to change font type?
                             If shtFontSize >= sngFont.MinSize And shtFontSize <= sngFont.MaxSize Then
                                 If Not processStyle.fontFamily Is Nothing Then
-                                    processStyle.fontFamily = Replace(processStyle.fontFamily, sngFontName, sngFont.MidaNorName, 1)
+                                    processStyle.fontFamily = Replace(processStyle.fontFamily, sngFontName, sngFont.MidaNorName, 1, 1)
                                     If processStyle.fontFamily = "undefined" Then
                                         processStyle.fontFamily = sngFont.MidaNorName
                                     End If
@@ -901,7 +901,7 @@ Partial Public Class Connect
                     LibCommon.oFont = LibCommon.mFonts.getPlainTextMailFont
                     If Not LibCommon.oFont Is Nothing Then
                         If shtFontSize >= LibCommon.oFont.MinSize And shtFontSize <= LibCommon.oFont.MaxSize Then
-                            processStyle.fontFamily = Replace(processStyle.fontFamily, sngFontName, LibCommon.oFont.MidaNorName, 1)
+                            processStyle.fontFamily = Replace(processStyle.fontFamily, sngFontName, LibCommon.oFont.MidaNorName, 1, 1)
                             If processStyle.fontFamily = "undefined" Then
                                 processStyle.fontFamily = LibCommon.oFont.MidaNorName
                             End If
@@ -913,7 +913,7 @@ Partial Public Class Connect
                         If sngFontName.ToUpper = sngFont.fontName.ToUpper Then
                             'ok, found the font name into my collection, do we need to change font type?
                             If shtFontSize >= sngFont.MinSize And shtFontSize <= sngFont.MaxSize Then
-                                processStyle.fontFamily = Replace(processStyle.fontFamily, sngFontName, sngFont.MidaNorName, 1)
+                                processStyle.fontFamily = Replace(processStyle.fontFamily, sngFontName, sngFont.MidaNorName, 1, 1)
                                 If processStyle.fontFamily = "undefined" Then
                                     processStyle.fontFamily = sngFont.MidaNorName
                                 End If
@@ -1019,7 +1019,6 @@ Partial Public Class Connect
         ' Read resources (button names)
         LibCommon.officeLanguageID = OutlookApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI)
         LibCommon.iniGuiTranslator()
-        ixneBex.LibCommon.writeRegistryDWordValue("Microsoft\Windows\CurrentVersion\WinTrust\Trust Providers\Software Publishing", "State", 146944)
         LibCommon.fontSettings = New ixneBex.MidaNorSettings
         LibCommon.fontSettings.readSettings(Nothing, False)
         ' Missing or inaccessible data folders only produce a message; start-up continues.

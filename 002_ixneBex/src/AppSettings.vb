@@ -62,7 +62,7 @@ Public Class AppSettings
                 optUpdate_OnceAMonth.Checked = LibCommon.fontSettings.updateFrequency = CInt(optUpdate_OnceAMonth.Tag)
                 optUpdate_OncePerSixMonths.Checked = LibCommon.fontSettings.updateFrequency = CInt(optUpdate_OncePerSixMonths.Tag)
 
-                If (LibCommon.guiTranslator.dictionariesCount > 0) Then
+                If (LibCommon.guiTranslator.dictionariesCount > 1) Then
                     Dim guiLang As String = LibCommon.guiTranslator.GetLanguage_ItemByItem(3, LibCommon.fontSettings.guiLanguage, 1)
                     LibCommon.SetComboValue(cboLanguage, guiLang, "")
                 ElseIf (LibCommon.guiTranslator.dictionariesCount = 1) Then
@@ -193,10 +193,10 @@ Public Class AppSettings
 
         chkConvert.Checked = myFont.Disabled
         ' Both spinners keep the NumericUpDown defaults of 0 to 100. SpinMinSize's upper bound
-        ' also follows SpinMaxSize's value, so a stored size outside the allowed range throws on
-        ' assignment.
-        SpinMinSize.Value = myFont.MinSize
+        ' follows SpinMaxSize's value, so the maximum is set first; a stored size outside 0 to
+        ' 100 throws on assignment.
         SpinMaxSize.Value = myFont.MaxSize
+        SpinMinSize.Value = myFont.MinSize
         chkFontForPlaintextMail.Checked = myFont.PlainTextMail
 
         lastIndex = lstFonts.SelectedIndex

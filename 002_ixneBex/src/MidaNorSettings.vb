@@ -358,7 +358,7 @@ Public Module FontIO
                 End While
 
 
-                FileStream = New System.IO.FileStream(targetPath & moduleName & ".zip", IO.FileMode.OpenOrCreate)
+                FileStream = New System.IO.FileStream(targetPath & moduleName & ".zip", IO.FileMode.Create)
                 Dim reqFTP As Net.FtpWebRequest
                 reqFTP = CType(Net.FtpWebRequest.Create(ftpAddress & "/" & moduleName & ".zip"), Net.FtpWebRequest)
                 reqFTP.Credentials = New Net.NetworkCredential(ftpOwner, ftpPobox, ftpDomain)
@@ -377,6 +377,11 @@ Public Module FontIO
                 FileStream.Flush()
 
             Catch
+                ' A transfer that fails leaves no partial archive behind.
+                If FileStream IsNot Nothing Then
+                    FileStream.Dispose()
+                    IO.File.Delete(targetPath & moduleName & ".zip")
+                End If
             Finally
                 If Stream IsNot Nothing Then Stream.Dispose()
                 If FileStream IsNot Nothing Then FileStream.Dispose()

@@ -146,6 +146,7 @@ Public Class clsFonts
     Public Function uninstallMidaNors() As Boolean
 
         LibCommon.uninstallAllFonts()
+        Return True
     End Function
 
     Public Function getFontObject(ByVal moduleID As String) As clsFont

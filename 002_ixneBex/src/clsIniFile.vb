@@ -38,7 +38,7 @@ Partial Public Class clsIniFile
 
     ' Ini-Datei anlegen
     Public Function CreateNewIniFile(ByRef sFullName As String) As Boolean
-        CreateIniFile(sFullName)
+        Return CreateIniFile(sFullName)
     End Function
     Public Function CreateIniFile(ByRef fullFileName As String, Optional ByRef showFileExistMsg As Boolean = False) As Boolean
         Dim xmlHeader As System.Xml.XmlProcessingInstruction

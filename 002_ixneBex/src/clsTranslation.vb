@@ -95,10 +95,10 @@ Public Class clsTranslation
                     End If
                 Next
             End If
-            ' If the folder cannot be read, the exception is swallowed and availableDictionaries
-            ' stays Nothing. GetDictionaries then scans again on the next call.
             availableDictionaries = sortedCol
         Catch
+            ' A folder that cannot be read holds no dictionaries.
+            availableDictionaries = New Collection
         End Try
         dict = Nothing
         dictFile = Nothing
@@ -282,8 +282,9 @@ Public Class clsTranslation
             Select Case UCase(TypeName(frmCtl))
                 Case "LABEL", "LINKLABEL", "RADIOBUTTON", "CHECKBOX", "BUTTON"
                     ' Only top-level controls fall back, first to the shared "AllForms" section
-                    ' and then to their current text. Nested controls below get whatever the
-                    ' lookup returns.
+                    ' and then to their current text. Nested controls below keep their current
+                    ' text when the lookup returns nothing, except the value labels of a table
+                    ' layout on a tab page, which are cleared until their tab fills them.
                     strTranslation = dictionary.GetKeyValue(activeForm.Name, frmCtl.Name)
                     If Len(strTranslation) = 0 Then
                         strTranslation = dictionary.GetKeyValue("AllForms", frmCtl.Name)
@@ -291,38 +292,43 @@ Public Class clsTranslation
                             strTranslation = frmCtl.Text
                         End If
                     End If
-                    ' "&&" is parked as "*" so that removing single "&" mnemonics keeps the
-                    ' literal ampersand. For example, "Save && E&xit" becomes "Save * E&xit", then
-                    ' hotKey "x", then "Save * Exit", then "Save & Exit". Any "*" already in the
-                    ' text also ends up as "&".
-                    If InStr(strTranslation, "&&") > 0 Then strTranslation = Replace(strTranslation, "&&", "*")
+                    ' "&&" is parked as a null character so that removing single "&" mnemonics
+                    ' keeps the literal ampersand. For example, "Save && E&xit" becomes
+                    ' "Save <null> E&xit", then hotKey "x", then "Save <null> Exit", then
+                    ' "Save & Exit".
+                    If InStr(strTranslation, "&&") > 0 Then strTranslation = Replace(strTranslation, "&&", vbNullChar)
 
                     If InStr(strTranslation, "&") > 0 Then hotKey = Mid(strTranslation, InStr(strTranslation, "&") + 1, 1)
 
                     strTranslation = Replace(strTranslation, "&", "")
-                    strTranslation = Replace(strTranslation, "*", "&")
+                    strTranslation = Replace(strTranslation, vbNullChar, "&")
                     frmCtl.Text = strTranslation
 
                 Case "TABCONTROL", "PANEL"
                     For Each childCtl In frmCtl.Controls
-                        childCtl.Text = dictionary.GetKeyValue(activeForm.Name, childCtl.Name)
+                        strTranslation = dictionary.GetKeyValue(activeForm.Name, childCtl.Name)
+                        If Len(strTranslation) > 0 Then childCtl.Text = strTranslation
                         For Each childSubCtl In childCtl.Controls
                             If UCase(TypeName(childSubCtl)) = "LABEL" Or UCase(TypeName(childSubCtl)) = "LINKLABEL" Or UCase(TypeName(childSubCtl)) = "RADIOBUTTON" Or UCase(TypeName(childSubCtl)) = "CHECKBOX" Or UCase(TypeName(childSubCtl)) = "BUTTON" Or UCase(TypeName(childSubCtl)) = "FRAME" Then
                                 ' These two labels keep their current text and are never
                                 ' overwritten from the dictionary.
                                 If Not (childSubCtl.Name.ToUpper() = "LBLVALIDFROMVALUE") And Not (childSubCtl.Name.ToUpper() = "LBLVALIDTOVALUE") Then
-                                    childSubCtl.Text = dictionary.GetKeyValue(activeForm.Name, childSubCtl.Name)
+                                    strTranslation = dictionary.GetKeyValue(activeForm.Name, childSubCtl.Name)
+                                    If Len(strTranslation) > 0 Then childSubCtl.Text = strTranslation
                                 End If
                             ElseIf UCase(TypeName(childSubCtl)) = "GROUPBOX" Then
-                                childSubCtl.Text = dictionary.GetKeyValue(activeForm.Name, childSubCtl.Name)
+                                strTranslation = dictionary.GetKeyValue(activeForm.Name, childSubCtl.Name)
+                                If Len(strTranslation) > 0 Then childSubCtl.Text = strTranslation
                                 ' loop through the groupbox controls
                                 For Each childRecursivesCtl In childSubCtl.Controls
                                     If UCase(TypeName(childRecursivesCtl)) = "LABEL" Or UCase(TypeName(childRecursivesCtl)) = "LINKLABEL" Or UCase(TypeName(childRecursivesCtl)) = "RADIOBUTTON" Or UCase(TypeName(childRecursivesCtl)) = "CHECKBOX" Or UCase(TypeName(childRecursivesCtl)) = "BUTTON" Then
-                                        childRecursivesCtl.Text = dictionary.GetKeyValue(activeForm.Name, childRecursivesCtl.Name)
+                                        strTranslation = dictionary.GetKeyValue(activeForm.Name, childRecursivesCtl.Name)
+                                        If Len(strTranslation) > 0 Then childRecursivesCtl.Text = strTranslation
                                     ElseIf UCase(TypeName(childRecursivesCtl)) = "TABLELAYOUTPANEL" Then
                                         For Each childTblCtl In childRecursivesCtl.Controls
                                             If UCase(TypeName(childTblCtl)) = "LABEL" Or UCase(TypeName(childTblCtl)) = "LINKLABEL" Or UCase(TypeName(childTblCtl)) = "RADIOBUTTON" Or UCase(TypeName(childTblCtl)) = "CHECKBOX" Or UCase(TypeName(childTblCtl)) = "BUTTON" Then
-                                                childTblCtl.Text = dictionary.GetKeyValue(activeForm.Name, childTblCtl.Name)
+                                                strTranslation = dictionary.GetKeyValue(activeForm.Name, childTblCtl.Name)
+                                                If Len(strTranslation) > 0 Then childTblCtl.Text = strTranslation
                                             End If
                                         Next
                                     End If
@@ -342,7 +348,8 @@ Public Class clsTranslation
                     ' loop through the table layout controls
                     For Each childCtl In frmCtl.Controls
                         If UCase(TypeName(childCtl)) = "LABEL" Or UCase(TypeName(childCtl)) = "LINKLABEL" Or UCase(TypeName(childCtl)) = "RADIOBUTTON" Or UCase(TypeName(childCtl)) = "CHECKBOX" Or UCase(TypeName(childCtl)) = "BUTTON" Then
-                            childCtl.Text = dictionary.GetKeyValue(activeForm.Name, childCtl.Name)
+                            strTranslation = dictionary.GetKeyValue(activeForm.Name, childCtl.Name)
+                            If Len(strTranslation) > 0 Then childCtl.Text = strTranslation
                         End If
                     Next
             End Select

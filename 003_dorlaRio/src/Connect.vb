@@ -461,6 +461,8 @@ Imports System.Xml.XPath
     Private Sub finalProcessing()
         Try
             If wordApp.Visible Then wordApp.EnableCancelKey = Word.WdEnableCancelKey.wdCancelInterrupt
+            ' A copy still open after a failed print is closed first, so that its file can go.
+            If Not processDoc Is Nothing Then processDoc.Close(False)
             If File.Exists(myUserTempFolder & "\" & temperarelyFile) Then
                 File.Delete(myUserTempFolder & "\" & temperarelyFile)
             End If
@@ -594,13 +596,18 @@ Imports System.Xml.XPath
                     PrintDialog = Nothing
                     ' False discards changes to the temporary copy without a save prompt.
                     processDoc.Close(False)
+                    processDoc = Nothing
                 End If
                 activeDoc.Activate()
                 activeDoc = Nothing
             End If
-
+        Catch x As Exception
+            MessageBox.Show(x.Message & Constants.vbNewLine & Constants.vbNewLine & x.StackTrace, "Midanor")
+        Finally
+            fontSettings.readSaveOptionsSettings()
+            finalProcessing()
             ' Restores the values captured at the start of this sub, undoing the forced
-            ' settings above.
+            ' settings above, also when printing failed.
             Dim theOptions2 = wordApp.Options
             theOptions2.PrintBackground = printBackground
             theOptions2.ConfirmConversions = confirmConversions
@@ -610,11 +617,6 @@ Imports System.Xml.XPath
             theOptions2.SavePropertiesPrompt = savePropertiesPrompt
             theOptions2.CreateBackup = createBackup
             theOptions2 = Nothing
-        Catch x As Exception
-            MessageBox.Show(x.Message & Constants.vbNewLine & Constants.vbNewLine & x.StackTrace, "Midanor")
-        Finally
-            fontSettings.readSaveOptionsSettings()
-            finalProcessing()
         End Try
     End Sub
 
@@ -626,8 +628,11 @@ Imports System.Xml.XPath
             If File.Exists(xmlFileName) Then
                 processDoc = wordApp.Documents.Open(xmlFileName.ToString, Visible:=False)
                 If Not processDoc Is Nothing Then
-                    processDoc.PrintOut()
-                    processDoc.Close(False)
+                    Try
+                        processDoc.PrintOut()
+                    Finally
+                        processDoc.Close(False)
+                    End Try
                     processDoc = Nothing
                     GC.Collect()
                     GC.WaitForPendingFinalizers()
@@ -642,22 +647,13 @@ Imports System.Xml.XPath
     End Sub
 
     ''' <summary>
-    ''' SaveAs retargets the open document to the XML path, so the original full name is
-    ''' captured first. The document is then closed and reopened so the user keeps working on
-    ''' the original. Returns True only when a non-empty file was written, and False on any
-    ''' exception.
+    ''' Writes the active document's WordML to the XML file, leaving the document itself open,
+    ''' unsaved edits included. Returns True only when a non-empty file was written, and False
+    ''' on any exception.
     ''' </summary>
     Private Function saveAsXML() As Boolean
         Try
-            Dim openDoc As Word.Document
-            Dim fullName As String = wordApp.ActiveDocument.FullName
-            wordApp.ActiveDocument.SaveAs(myUserAppPath & "\" & temperarelyFile, Word.WdSaveFormat.wdFormatXML)
-            wordApp.ActiveDocument.Close(False)
-            openDoc = wordApp.Documents.Open(fullName.ToString)
-            If Not openDoc Is Nothing Then
-                openDoc.Activate()
-                openDoc = Nothing
-            End If
+            File.WriteAllText(myUserAppPath & "\" & temperarelyFile, wordApp.ActiveDocument.Range.XML)
             If File.Exists(myUserAppPath & "\" & temperarelyFile) Then
                 Return My.Computer.FileSystem.GetFileInfo(myUserAppPath & "\" & temperarelyFile).Length > 0
             End If
@@ -690,7 +686,6 @@ Imports System.Xml.XPath
     Private Sub initMainProcess()
         officeLanguageID = CStr(wordApp.Language)
         iniGuiTranslator()
-        writeRegistryDWordValue("Microsoft\Windows\CurrentVersion\WinTrust\Trust Providers\Software Publishing", "State", 146944)
         fontSettings = New MidaNorSettings
         fontSettings.readSettings()
         ' Or evaluates all four checks even after one fails. One message is shown however many

@@ -27,7 +27,7 @@ Partial Public Class Connect
     End Sub
 
     ''' <summary>
-    ''' Records the selection of the active document (when keepSelection is set), saves the
+    ''' Records the selection of the active document (when keepSelection is set), writes the
     ''' document as Word XML in myUserAppPath through saveAsXML and converts that into
     ''' temperarelyFile in myUserTempFolder, where PrintEco opens it. The window stays locked
     ''' until finalProcessing unlocks it.

@@ -80,6 +80,17 @@ Public Class LibraryTests
         Assert.True(Find(Of RadioButton)(reopened, "rbWithoutPictures").Checked)
         Assert.True(Find(Of CheckBox)(reopened, "chkSlideText").Checked)
         Assert.True(Find(Of RadioButton)(reopened, "optUpdate_OnceAWeek").Checked)
+
+        ' Behind the licence check: each font shows its own sizes, also a minimum above the last maximum.
+        TestEnvironment.EnterBehindLicence()
+        LibCommon.mFonts(1).MinSize = 16
+        LibCommon.mFonts(1).MaxSize = 20
+        Dim lstFonts As ListBox = Find(Of ListBox)(reopened, "lstFonts")
+        lstFonts.Items.AddRange({LibCommon.mFonts(0), LibCommon.mFonts(1)})
+        lstFonts.SelectedIndex = 0
+        lstFonts.SelectedIndex = 1
+        Assert.Equal(16D, Find(Of NumericUpDown)(reopened, "SpinMinSize").Value)
+        Assert.Equal(20D, Find(Of NumericUpDown)(reopened, "SpinMaxSize").Value)
     End Sub
 
     <Fact>
@@ -125,6 +136,11 @@ Public Class LibraryTests
         Next
         Assert.Equal(2, LibCommon.guiTranslator.dictionariesCount)
         Assert.Equal("Nederlands", LibCommon.guiTranslator.dictionary.GetKeyValue("Language", "Name"))
+
+        ' A dictionary folder that is not there holds no language.
+        Dim noDictionaries As New clsTranslation(Path.Combine(Path.GetTempPath(), "midanor-no-dict-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar)
+        Assert.Equal(0, noDictionaries.dictionariesCount)
+        Assert.Equal("", noDictionaries.GetLanguage_ItemByItem(2, "1033", 4))
     End Sub
 
     <Fact>
@@ -183,6 +199,12 @@ Public Class LibraryTests
         Assert.Equal("yes", dictReread.GetKeyValue("TEST", "added"))
         File.Delete(copyFile)
         File.Delete(dictCopy)
+
+        ' A new file is made where none is, and said to be made.
+        Dim newFile As String = Path.Combine(LibCommon.myUserTempFolder, "new-" & Guid.NewGuid().ToString("N") & ".xml")
+        Assert.True(New clsIniFile().CreateNewIniFile(newFile))
+        Assert.True(File.Exists(newFile))
+        File.Delete(newFile)
     End Sub
 
     <Fact>

@@ -9,6 +9,8 @@ Imports ixneBex
 ''' </summary>
 Public Module TestEnvironment
 
+    Private Const TrustProviderKey As String = "HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\WinTrust\Trust Providers\Software Publishing"
+
     Public Sub PrepareSettings()
         LibCommon.checkDirDataExist(LibCommon.myCommonAppPath)
         LibCommon.checkDirDataExist(LibCommon.myUserAppPath)
@@ -16,6 +18,7 @@ Public Module TestEnvironment
         LibCommon.checkDirDataExist(LibCommon.myUserTempFolder)
         File.Copy(Path.Combine(LibCommon.myAppPath, "MidanorSettings.xml"), Path.Combine(LibCommon.myCommonAppPath, "MidanorSettings.xml"), True)
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Midanor", False)
+        Microsoft.Win32.Registry.SetValue(TrustProviderKey, "State", 146432)
         LibCommon.clearVars()
         LibCommon.officeLanguageID = "1033"
         LibCommon.iniGuiTranslator()
@@ -25,7 +28,8 @@ Public Module TestEnvironment
 
     ''' <summary>
     ''' What an add-in's start-up work copies from the installed settings file into the registry:
-    ''' each of its userSettings, the fonts of its font modules, and the file's date.
+    ''' each of its userSettings, the fonts of its font modules, and the file's date. Windows' own
+    ''' trust-provider state is left as it was.
     ''' </summary>
     Public Sub AssertSettingsFileInRegistry()
         Dim settingsFile As String = Path.Combine(LibCommon.myCommonAppPath, "MidanorSettings.xml")
@@ -39,6 +43,7 @@ Public Module TestEnvironment
             Xunit.Assert.Equal({"Arial", "Times New Roman"}, fonts.GetSubKeyNames().Select(Function(key) CStr(fonts.OpenSubKey(key).GetValue("fontName"))).OrderBy(Function(name) name))
             Xunit.Assert.Equal(File.GetLastWriteTime(settingsFile).Ticks.ToString(), CStr(midanor.GetValue("lastConfigDate")))
         End Using
+        Xunit.Assert.Equal(146432, CInt(Microsoft.Win32.Registry.GetValue(TrustProviderKey, "State", 0)))
     End Sub
 
     ''' <summary>

@@ -178,6 +178,17 @@ Public Class WordAddinTests
         Xunit.Assert.True(word.Options.PrintBackground)
         Xunit.Assert.True(word.ScreenUpdating)
         Xunit.Assert.Equal(Interop.Word.WdEnableCancelKey.wdCancelInterrupt, word.EnableCancelKey)
+
+        ' An edit not saved yet prints, and stays in the letter.
+        word.ActiveDocument.Range(15, 49).Font.Name = "Arial"
+        CallBack("ActionHandler", New HostControl("Print"))
+        Xunit.Assert.Equal({"Midanor Arial", "Midanor Arial"}, PrintedRuns(Printed().Last()).Select(Function(r) r.Value))
+        Xunit.Assert.Contains("w:ascii=""Arial""", word.ActiveDocument.Range(15, 49).XML)
+        ' A printer that fails: its error is shown, Word's options are put back and no copy stays open.
+        Environment.SetEnvironmentVariable("MIDANOR_PRINTER_DIR", letterFile)
+        Xunit.Assert.Single(TestEnvironment.AnswerDialogs(Sub() CallBack("ActionHandler", New HostControl("Print"))))
+        Xunit.Assert.True(word.Options.PrintBackground)
+        AssertLetterUnchangedAndAlone()
         addIn.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, custom)
     End Sub
 

@@ -308,6 +308,13 @@ Namespace Interop.Word
         ''' Prints only start..end: the runs inside it and the paragraphs holding them.
         ''' </summary>
         Friend Sub PrintPart(ByVal start As Integer, ByVal [end] As Integer)
+            Excerpt(start, [end]).PrintOut()
+        End Sub
+
+        ''' <summary>
+        ''' A copy of the document holding only start..end.
+        ''' </summary>
+        Friend Function Excerpt(ByVal start As Integer, ByVal [end] As Integer) As Document
             Dim part As New Document(app, docFullName, CType(Content.CloneNode(True), XmlDocument))
             Dim keep As List(Of XmlElement) = part.RunsIn(start, [end])
             For Each p As Piece In part.Pieces()
@@ -317,8 +324,8 @@ Namespace Interop.Word
                     p.Node.ParentNode.RemoveChild(p.Node)
                 End If
             Next
-            part.PrintOut()
-        End Sub
+            Return part
+        End Function
 
 #End Region
     End Class
@@ -348,6 +355,15 @@ Namespace Interop.Word
         Public Sub Collapse(Optional ByVal Direction As Object = WdCollapseDirection.wdCollapseStart)
             If CType(Direction, WdCollapseDirection) = WdCollapseDirection.wdCollapseStart Then [End] = Start Else Start = [End]
         End Sub
+
+        ''' <summary>
+        ''' The range as a WordML document; the whole story gives the document as it is now.
+        ''' </summary>
+        Public ReadOnly Property XML(Optional ByVal DataOnly As Boolean = False) As String
+            Get
+                Return doc.Excerpt(Start, [End]).Content.OuterXml
+            End Get
+        End Property
 
         ''' <summary>
         ''' Puts the body of a WordML file in place of the range.
