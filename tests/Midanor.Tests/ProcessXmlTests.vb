@@ -102,7 +102,7 @@ Public Class ProcessXmlTests
 
         ' No font of its own: the character style's, else the paragraph style's, within its size.
         Assert.Equal("Midanor Arial", Attr(doc, String.Format(r, "charStyle") & "w:rFonts/@w:ascii"))
-        For Each name As String In {"w:rFonts/@w:ascii", "w:rFonts/@w:h-ansi", "w:rFonts/@w:fareast", "w:rFonts/@w:cs"}
+        For Each name As String In {"w:rFonts/@w:ascii", "w:rFonts/@w:h-ansi", "w:rFonts/@w:fareast", "w:rFonts/@w:cs", "wx:font/@wx:val"}
             Assert.Equal("Midanor Arial", Attr(doc, String.Format(r, "heading") & name))
         Next
         Assert.Equal("Midanor Arial", Attr(doc, String.Format(r, "bold") & "w:rFonts/@w:ascii"))
