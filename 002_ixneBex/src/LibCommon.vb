@@ -102,12 +102,6 @@ Partial Public Module LibCommon
         End Using
     End Sub
 
-    Public Sub writeRegistryDWordValue(ByVal regKey As String, ByVal valueName As String, ByVal value As Integer)
-        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\" & regKey)
-            key.SetValue(valueName, value, RegistryValueKind.DWord)
-        End Using
-    End Sub
-
     ''' <summary>The names of the key's subkeys, or Nothing when the key is missing.</summary>
     Public Function getRegistrySubKey(ByVal regKey As String) As String()
         Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\" & regKey)
