@@ -6,7 +6,7 @@ Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>
-''' The library (002_ixneBex): its two dialogs, the translator, the XML files, the settings in the
+''' The library (ixneBex): its two dialogs, the translator, the XML files, the settings in the
 ''' registry, the font list, the font updates and the licence, each from a fresh install.
 ''' </summary>
 Public Class LibraryTests
