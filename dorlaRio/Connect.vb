@@ -514,7 +514,7 @@ Imports System.Xml.XPath
             createBackup = wordApp.Options.CreateBackup
         Catch ex As System.Runtime.InteropServices.COMException
             If Val(wordApp.Version) = 14 Then
-                guiTranslator.displayMsg("PROTECTED_VIEW", 16, "Midanor")
+                guiTranslator.displayMsg("PROTECTED_VIEW", MsgBoxStyle.Critical, "Midanor")
             Else
                 MessageBox.Show(ex.Message & Environment.NewLine & Environment.NewLine & ex.StackTrace, "Midanor")
             End If

@@ -635,7 +635,7 @@ Partial Public Class Connect
                 oInsp = Nothing
                 newItem.Delete()
                 newItem = Nothing
-                ixneBex.LibCommon.guiTranslator.displayMsg("MSO2003_WORD_EMAILEDITOR", SWP_NOACTIVATE, "Midanor", "", "")
+                ixneBex.LibCommon.guiTranslator.displayMsg("MSO2003_WORD_EMAILEDITOR", MsgBoxStyle.Critical, "Midanor", "", "")
                 Return
             End If
 
@@ -1027,7 +1027,7 @@ Partial Public Class Connect
                     Not LibCommon.checkDirDataExist(LibCommon.myUserAppDataPath) Or _
                     Not LibCommon.checkDirDataExist(LibCommon.myUserTempFolder) Then
             ' translate error message
-            LibCommon.guiTranslator.displayMsg("NOAPPIOACCES", SWP_NOACTIVATE, "Midanor", "", "")
+            LibCommon.guiTranslator.displayMsg("NOAPPIOACCES", MsgBoxStyle.Critical, "Midanor", "", "")
         End If
     End Sub
 
@@ -1134,9 +1134,9 @@ Partial Public Class Connect
             ' appended when present.
             If ixneBex.LibCommon.fontSettings.showMessages Then
                 If ex.Message.Length > 0 Then
-                    ixneBex.LibCommon.guiTranslator.displayMsg("INVALID_LIC_FILE2", SWP_NOACTIVATE, "Midanor", ControlChars.NewLine & ControlChars.NewLine & ex.Message, "")
+                    ixneBex.LibCommon.guiTranslator.displayMsg("INVALID_LIC_FILE2", MsgBoxStyle.Critical, "Midanor", ControlChars.NewLine & ControlChars.NewLine & ex.Message, "")
                 Else
-                    ixneBex.LibCommon.guiTranslator.displayMsg("INVALID_LIC_FILE", SWP_NOACTIVATE, "Midanor", "", "")
+                    ixneBex.LibCommon.guiTranslator.displayMsg("INVALID_LIC_FILE", MsgBoxStyle.Critical, "Midanor", "", "")
                 End If
             End If
         Finally
