@@ -3,10 +3,9 @@
 
 ''' <summary>
 ''' This GUID and these DispIds must match Office's own interface, because calls dispatch by id.
-''' 4288 = 0x10C0 = FDispatchable (0x1000) + FNonExtensible (0x80) + FDual (0x40).
 ''' </summary>
 <System.Runtime.InteropServices.ComImport()> _
-<System.Runtime.InteropServices.TypeLibType(CType(4288, System.Runtime.InteropServices.TypeLibTypeFlags))> _
+<System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FDual Or System.Runtime.InteropServices.TypeLibTypeFlags.FNonExtensible Or System.Runtime.InteropServices.TypeLibTypeFlags.FDispatchable)> _
 <System.Reflection.DefaultMember("Title")> _
 <System.Runtime.InteropServices.Guid("000C033B-0000-0000-C000-000000000046")> _
 Public Interface CustomTaskPane

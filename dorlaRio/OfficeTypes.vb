@@ -27,12 +27,9 @@ Public Enum BackstageGroupStyle
     BackstageGroupStyleError = 2
 End Enum
 
-''' <summary>
-''' 4160 = 0x1040 = FDispatchable (0x1000) + FDual (0x40).
-''' </summary>
 <System.Runtime.InteropServices.ComImport()> _
 <System.Runtime.InteropServices.Guid("000C0396-0000-0000-C000-000000000046")> _
-<System.Runtime.InteropServices.TypeLibType(CType(4160, System.Runtime.InteropServices.TypeLibTypeFlags))> _
+<System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FDual Or System.Runtime.InteropServices.TypeLibTypeFlags.FDispatchable)> _
 Public Interface IRibbonExtensibility
 
     ''' <summary>
@@ -42,7 +39,7 @@ Public Interface IRibbonExtensibility
 
 End Interface
 
-<System.Runtime.InteropServices.TypeLibType(CType(4160, System.Runtime.InteropServices.TypeLibTypeFlags))> _
+<System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FDual Or System.Runtime.InteropServices.TypeLibTypeFlags.FDispatchable)> _
 <System.Runtime.InteropServices.Guid("000C0395-0000-0000-C000-000000000046")> _
 <System.Runtime.InteropServices.ComImport()> _
 Public Interface IRibbonControl

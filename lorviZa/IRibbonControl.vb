@@ -4,7 +4,7 @@ Imports System.Runtime.InteropServices
 ''' Passed to ribbon callbacks. Context is the window hosting the control, and Tag is the tag
 ''' from the ribbon XML.
 ''' </summary>
-<ComImport(), TypeLibType(4160S), Guid("000C0395-0000-0000-C000-000000000046")> _
+<ComImport(), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable), Guid("000C0395-0000-0000-C000-000000000046")> _
 Public Interface IRibbonControl
     <DispId(1)> _
     ReadOnly Property Id() As String

@@ -5,7 +5,7 @@ Imports System.Runtime.CompilerServices
 ''' The DispIds must match Office's interface. Invalidate makes Office query every callback
 ''' again.
 ''' </summary>
-<ComImport(), Guid("000C03A7-0000-0000-C000-000000000046"), TypeLibType(4160S)> _
+<ComImport(), Guid("000C03A7-0000-0000-C000-000000000046"), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable)> _
 Public Interface IRibbonUI
     <MethodImpl(MethodImplOptions.InternalCall), DispId(1)> _
     Sub Invalidate()
