@@ -38,7 +38,7 @@ Public Class AppSettings
                 End If
 
                 Dim gui_language As String
-                For Each gui_language In LibCommon.guiTranslator.GetAvailableLanguageItems(1)
+                For Each gui_language In LibCommon.guiTranslator.GetAvailableLanguageItems(eGetLanguageProperty.byFullLanguageName)
                     cboLanguage.Items.Add(gui_language)
                 Next
 
@@ -63,7 +63,7 @@ Public Class AppSettings
                 optUpdate_OncePerSixMonths.Checked = LibCommon.fontSettings.updateFrequency = CInt(optUpdate_OncePerSixMonths.Tag)
 
                 If (LibCommon.guiTranslator.dictionariesCount > 1) Then
-                    Dim guiLang As String = LibCommon.guiTranslator.GetLanguage_ItemByItem(3, LibCommon.fontSettings.guiLanguage, 1)
+                    Dim guiLang As String = LibCommon.guiTranslator.GetLanguage_ItemByItem(eGetLanguageProperty.byLanguageID, LibCommon.fontSettings.guiLanguage, eGetLanguageProperty.byFullLanguageName)
                     LibCommon.SetComboValue(cboLanguage, guiLang, "")
                 ElseIf (LibCommon.guiTranslator.dictionariesCount = 1) Then
                     cboLanguage.SelectedIndex = 0
@@ -127,7 +127,7 @@ Public Class AppSettings
         If Not LibCommon.fontSettings Is Nothing Then
             ' Converts the combo's display text back to the stored form with the inverse of the
             ' lookup in initForm.
-            LibCommon.fontSettings.guiLanguage = LibCommon.guiTranslator.GetLanguage_ItemByItem(1, CStr(cboLanguage.SelectedItem), 3)
+            LibCommon.fontSettings.guiLanguage = LibCommon.guiTranslator.GetLanguage_ItemByItem(eGetLanguageProperty.byFullLanguageName, CStr(cboLanguage.SelectedItem), eGetLanguageProperty.byLanguageID)
             LibCommon.fontSettings.convertColorToBlack = chkConvertColorToBlack.Checked
             LibCommon.fontSettings.convertTables = chkConvertTables.Checked
             LibCommon.fontSettings.directSelectionPrint = chkDirectSelectionPrint.Checked
@@ -209,7 +209,7 @@ Public Class AppSettings
 
                 Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
                 If Not IsNothing(cboLanguage.SelectedItem) Then
-                    LibCommon.guiTranslator.dictionaryLanguage = LibCommon.guiTranslator.GetLanguage_ItemByItem(1, CStr(cboLanguage.SelectedItem), 3)
+                    LibCommon.guiTranslator.dictionaryLanguage = LibCommon.guiTranslator.GetLanguage_ItemByItem(eGetLanguageProperty.byFullLanguageName, CStr(cboLanguage.SelectedItem), eGetLanguageProperty.byLanguageID)
                     LibCommon.guiTranslator.TranslateFormControls(Me)
                 End If
                 ' Cleared even when no item is selected, so the license tab is rebuilt on its next

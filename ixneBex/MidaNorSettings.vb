@@ -124,7 +124,7 @@ Public Class MidaNorSettings
     Public convertColorToBlack As Boolean = False
     Public convertTables As Boolean = False
     Public directSelectionPrint As Boolean = False
-    Public printPictures As Int32 = 3
+    Public printPictures As Int32 = PictureOption.printPictures
     Public slideText As Boolean = False
     Public showSettingsOption As Boolean = False
     Public showMessages As Boolean = False
@@ -256,7 +256,7 @@ Public Class MidaNorSettings
 
         For Each currentNode As XmlNode In configXml.GetNodesByXpath("//ROOT/Languages/Language")
             If (configXml.getAttributeValue("LCID_Dec", currentNode) = officeLanguageID) Then
-                guiLanguage = guiTranslator.GetLanguage_ItemByItem(CInt(eGetLanguageProperty.byFullLanguageName), configXml.getAttributeValue("LCID", currentNode), CInt(eGetLanguageProperty.byLanguageID))
+                guiLanguage = guiTranslator.GetLanguage_ItemByItem(eGetLanguageProperty.byFullLanguageName, configXml.getAttributeValue("LCID", currentNode), eGetLanguageProperty.byLanguageID)
                 writeRegistryValue("Midanor\UserSettings", "guiLanguage", guiLanguage)
                 Exit For
             End If
