@@ -626,7 +626,7 @@ Imports System.Xml.XPath
     Private Sub printTheXMLdoc(xmlFileName As String)
         Try
             If File.Exists(xmlFileName) Then
-                processDoc = wordApp.Documents.Open(xmlFileName.ToString, Visible:=False)
+                processDoc = wordApp.Documents.Open(xmlFileName, Visible:=False)
                 If Not processDoc Is Nothing Then
                     Try
                         processDoc.PrintOut()
@@ -738,7 +738,6 @@ Imports System.Xml.XPath
                                   ByVal e As DoWorkEventArgs) _
                                   Handles backgroundworker.DoWork
         ' Do some time-consuming work on this thread.
-        Dim startDate As DateTime = DateTime.Now
         uninstallAllFonts()
         Dim myIniFile As New clsIniFile
         With myIniFile
@@ -816,7 +815,6 @@ Imports System.Xml.XPath
     ''' </summary>
     Private Sub backgroundworker_DoWorkEx(ByVal bValidApp As Boolean)
         ' Do some time-consuming work on this thread.
-        Dim startDate As DateTime = DateTime.Now
         uninstallAllFonts()
         Dim myIniFile As New clsIniFile
         With myIniFile

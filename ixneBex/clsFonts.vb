@@ -127,7 +127,7 @@ Public Class clsFonts
                             If IO.File.Exists(LibCommon.myUserAppDataPath & "\" & fName) Then
                                 ' A missing file is skipped, and the return value is not checked,
                                 ' so a failed load goes unnoticed and True is still returned.
-                                Dim apiRetVal As Long = AddFontResourceEx(LibCommon.myUserAppDataPath & "\" & fName, FR_NOT_ENUM, System.IntPtr.Zero)
+                                AddFontResourceEx(LibCommon.myUserAppDataPath & "\" & fName, FR_NOT_ENUM, System.IntPtr.Zero)
                             End If
                         Next
                     End If

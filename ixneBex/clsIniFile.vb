@@ -150,7 +150,6 @@ Partial Public Class clsIniFile
 
     ' Knoten ueber XPath-Ausdruck auslesen
     Public Function GetNodeByXpath(ByRef xPathQuery As String) As System.Xml.XmlNode
-        Dim retNode As System.Xml.XmlNode = Nothing
         ' XPath runs on the whole document and is case-sensitive, unlike the name lookups. For
         ' example: /configuration/Section[@name='Fonts']/Key[@name='Size']/@value.
         Return c_Dom.SelectSingleNode(xPathQuery)

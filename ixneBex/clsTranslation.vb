@@ -107,7 +107,6 @@ Public Class clsTranslation
     End Sub
 
     Private Function getAllFilesFromDir(lookInFolder As String) As Collection
-        Dim sPath As String = ""
         Dim oFolder As New System.IO.DirectoryInfo(lookInFolder)
         Dim oFiles() As System.IO.FileInfo = oFolder.GetFiles("dict_*.xml")
         Dim f As System.IO.FileInfo
@@ -193,8 +192,6 @@ Public Class clsTranslation
 #End Region
     Public Function GetLanguage_ItemByItem(ByRef in_Item As Integer, ByRef in_Value As String, ByRef out_Item As Integer) As String
 
-        Dim sRecord As String = ""
-
         ' An empty lookup value always yields "", as does a value that matches no record.
         If Len(in_Value) > 0 Then
 
@@ -202,9 +199,8 @@ Public Class clsTranslation
                 GetLanguage_ItemByItem = "dict_.xml"
             Else
                 For Each langItem As String In GetDictionaries()
-                    sRecord = langItem
-                    If UCase(GetElement(sRecord, in_Item, VALUE_SEPERATOR)) = UCase(in_Value) Then
-                        Return GetElement(sRecord, out_Item, VALUE_SEPERATOR)
+                    If UCase(GetElement(langItem, in_Item, VALUE_SEPERATOR)) = UCase(in_Value) Then
+                        Return GetElement(langItem, out_Item, VALUE_SEPERATOR)
                     End If
                 Next langItem
             End If
@@ -216,12 +212,10 @@ Public Class clsTranslation
 
     Public Function GetAvailableLanguageItems(ByRef Item As Integer) As Collection
 
-        Dim sRecord As String = ""
         Dim col As New Collection
 
         For Each langItem As String In GetDictionaries()
-            sRecord = langItem
-            col.Add(Me.GetElement(sRecord.ToString(), Item, VALUE_SEPERATOR))
+            col.Add(Me.GetElement(langItem, Item, VALUE_SEPERATOR))
         Next langItem
 
         Return col

@@ -525,7 +525,6 @@ Partial Public Class Connect
         Dim foundMailItem As Outlook.MailItem = Nothing
         Dim baseInspector As Outlook.Inspector = Nothing
         Dim olNs As Outlook.NameSpace = Nothing
-        Dim savedFromDisk As Word.Document = Nothing
 
         Dim newItem As Outlook.MailItem = Nothing
         Dim oInsp As Outlook.Inspector = Nothing
@@ -575,7 +574,7 @@ Partial Public Class Connect
             Dim pSafeItem As Redemption.SafeMailItem = Nothing
             pSafeItem = New Redemption.SafeMailItem
 
-            pSafeItem.Item = CType(foundMailItem, Object)
+            pSafeItem.Item = foundMailItem
             pSafeItem.SaveAs(ixneBex.LibCommon.myUserTempFolder & "\outlook2003.msg")
             rdoNewItem2 = rdoFolder2.Items.Add(Outlook.OlItemType.olMailItem)
             rdoNewItem2.Import(ixneBex.LibCommon.myUserTempFolder & "\outlook2003.msg")
@@ -735,7 +734,7 @@ Partial Public Class Connect
                 oInsp = Nothing
                 ' The explorer is activated before the original inspector, so focus ends on the
                 ' mail the user started from.
-                CType(baseInspector.Application.ActiveExplorer(), Outlook.Explorer).Activate()
+                baseInspector.Application.ActiveExplorer().Activate()
                 baseInspector.Activate()
             End If
 
@@ -767,7 +766,6 @@ Partial Public Class Connect
             baseDefaultStyle = Nothing
             tmpDefaultStyle = Nothing
             htmlDocument = Nothing
-            savedFromDisk = Nothing
             baseInspector = Nothing
             olNs = Nothing
             GC.Collect()
@@ -829,7 +827,6 @@ Partial Public Class Connect
     ''' quotes and sans-serif. Returns False when nothing is swapped.
     ''' </summary>
     Public Function ProcessStyleElement(ByVal processStyle As mshtml.IHTMLStyle, ByVal isPlainText As Boolean) As Boolean
-        Dim fontPrinted As Boolean = False
         Dim sngFontName As String = ""
         Dim shtFontSize As Short = 0
         If Not processStyle Is Nothing Then
@@ -882,7 +879,6 @@ Partial Public Class Connect
     ''' Same rules as ProcessStyleElement, applied to a stylesheet rule.
     ''' </summary>
     Public Function ProcessRuleStyleElement(ByVal processStyle As mshtml.IHTMLRuleStyle, ByVal isPlainText As Boolean) As Boolean
-        Dim fontPrinted As Boolean = False
         Dim sngFontName As String = ""
         Dim shtFontSize As Short = 0
         If Not processStyle Is Nothing Then
@@ -962,8 +958,7 @@ Partial Public Class Connect
     Private Function getCleanFontName(ByVal inValue As String) As String
         'replace single quotes
         Dim tmpValue As String
-        Dim inputValue As String = inValue
-        tmpValue = inputValue.Split(",")(0)
+        tmpValue = inValue.Split(",")(0)
         tmpValue = Replace(tmpValue, """", "")
         Return Replace(tmpValue, "'", "")
     End Function
@@ -1077,7 +1072,6 @@ Partial Public Class Connect
     End Sub
 
     Private Sub backgroundworker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles backgroundworker.DoWork
-        Dim stTime As DateTime = DateTime.Now
         ' All fonts are removed first and installed again only after a licence check passes.
         ixneBex.LibCommon.uninstallAllFonts()
         Dim iniFile As New ixneBex.clsIniFile
