@@ -296,12 +296,12 @@ Public Module FontIO
             targetPath &= moduleName & ".zip"
             Try
                 Dim ftpAddress As String
-                Dim ftpOwner As String
-                Dim ftpPobox As String
+                Dim ftpUser As String
+                Dim ftpPassword As String
                 Dim parsedName As String = moduleName
                 ftpAddress = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "Address"), "YOUR_ENCRYPTION_KEY")
-                ftpOwner = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "Owner"), "YOUR_ENCRYPTION_KEY")
-                ftpPobox = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "PoBox"), "YOUR_ENCRYPTION_KEY")
+                ftpUser = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "Owner"), "YOUR_ENCRYPTION_KEY")
+                ftpPassword = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "PoBox"), "YOUR_ENCRYPTION_KEY")
                 If moduleName.IndexOf("_") > 0 Then parsedName = moduleName.Substring(0, moduleName.IndexOf("_"))
 
                 If Right(ftpAddress, 1) = "/" Then
@@ -310,9 +310,9 @@ Public Module FontIO
                     ftpAddress = ftpAddress & "/" & parsedName & "/" & moduleName & ".zip"
                 End If
                 Dim myWebClient As New System.Net.WebClient()
-                If (ftpOwner IsNot Nothing AndAlso ftpPobox IsNot Nothing) Then
-                    If ftpOwner.Length > 0 And ftpPobox.Length > 0 Then
-                        myWebClient.Credentials = New NetworkCredential(ftpOwner, ftpPobox)
+                If (ftpUser IsNot Nothing AndAlso ftpPassword IsNot Nothing) Then
+                    If ftpUser.Length > 0 And ftpPassword.Length > 0 Then
+                        myWebClient.Credentials = New NetworkCredential(ftpUser, ftpPassword)
                     End If
                 End If
 
@@ -344,14 +344,14 @@ Public Module FontIO
             Try
                 Dim ftpAddress As String
                 Dim ftpDomain As String
-                Dim ftpOwner As String
-                Dim ftpPobox As String
+                Dim ftpUser As String
+                Dim ftpPassword As String
 
 
                 ftpAddress = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "Address"), "YOUR_ENCRYPTION_KEY")
                 ftpDomain = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "Domain"), "YOUR_ENCRYPTION_KEY")
-                ftpOwner = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "Owner"), "YOUR_ENCRYPTION_KEY")
-                ftpPobox = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "PoBox"), "YOUR_ENCRYPTION_KEY")
+                ftpUser = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "Owner"), "YOUR_ENCRYPTION_KEY")
+                ftpPassword = deCryptString(configXml.GetNodeAttributeValueByXpath("//ROOT/Settings/downloadAddress", "PoBox"), "YOUR_ENCRYPTION_KEY")
 
                 While Right(ftpDomain, 1) = "/"
                     ftpDomain = Left(ftpDomain, ftpDomain.Length - 1)
@@ -361,7 +361,7 @@ Public Module FontIO
                 FileStream = New System.IO.FileStream(targetPath & moduleName & ".zip", IO.FileMode.Create)
                 Dim reqFTP As Net.FtpWebRequest
                 reqFTP = CType(Net.FtpWebRequest.Create(ftpAddress & "/" & moduleName & ".zip"), Net.FtpWebRequest)
-                reqFTP.Credentials = New Net.NetworkCredential(ftpOwner, ftpPobox, ftpDomain)
+                reqFTP.Credentials = New Net.NetworkCredential(ftpUser, ftpPassword, ftpDomain)
                 reqFTP.Method = Net.WebRequestMethods.Ftp.DownloadFile
                 reqFTP.UseBinary = True
                 Response = CType(reqFTP.GetResponse(), Net.FtpWebResponse)
